@@ -110,7 +110,6 @@ Public Class PelbeTix : Implements Fennoren.Shopaid.Interfaces.IBillPrint
         Dim header, detail As String
         Dim xmlBillHeaderDoc, xmlbillDetailsDoc As Xml.XmlDocument
         Dim FullLine As String = "----------------------------------------------------------------------------------------------------------------------------------------"
-        Dim FileName As String
         Dim SaleNodeList As XmlNodeList
         Dim oneNode, HeaderNode As XmlNode
         Dim totalWidth As Integer = 137
@@ -131,11 +130,9 @@ Public Class PelbeTix : Implements Fennoren.Shopaid.Interfaces.IBillPrint
             Con.Open()
 
             '------------Params Add
-            FileName = Print_TransactionDate.ToString("yyyy-MM-dd")
-
             ParamTable = New Hashtable
             ' The date goes to the queries as yyyy-MM-dd text, not as a DateTime.
-            ParamTable.Add("BDate", FileName)
+            ParamTable.Add("BDate", Print_TransactionDate.ToString("yyyy-MM-dd"))
             ParamTable.Add("BNumber", Print_TransactionNumber)
             ParamTable.Add("BSeries", Print_TransactionSeries)
             ParamTable.Add("SCode", Print_StoreCode)
