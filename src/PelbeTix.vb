@@ -359,8 +359,8 @@ Public Class PelbeTix : Implements Fennoren.Shopaid.Interfaces.IBillPrint
 
                 Next
                 sw.WriteLine(FullLine)
-                ' Cut to 110 and padded to 111. With "Grand Total:" (12) and the 14-wide
-                ' amount, the line is exactly 111 + 12 + 14 = 137 = totalWidth.
+                ' Cut to 109 and padded to 110. With "Grand Total:" (12) and the 14-wide
+                ' amount, the line is 110 + 12 + 14 = 136 columns, as wide as FullLine.
                 printstr = Left("In Words:" & Helper.AmountInWords(grandTotal), totalWidth - 28).PadRight(totalWidth - 27)
                 printstr &= "Grand Total:" & Format(grandTotal, reportPrecision).PadLeft(14)
                 sw.WriteLine(printstr)
